@@ -26,8 +26,8 @@ Public Class SAPHRMA
         MVObjectType = "person"
 
         ' The comparison ignores case, so "Terminated" and "TERMINATED" are both skipped. Any
-        ' other status, including an unexpected one, is projected.
-        If csentry("employeeStatus").Value.ToLower.Equals("terminated") Then
+        ' other status, including an unexpected one or none, is projected.
+        If csentry("employeeStatus").IsPresent AndAlso csentry("employeeStatus").Value.ToLower.Equals("terminated") Then
             result = False
         End If
 

@@ -41,6 +41,7 @@ Public Class SAPHRMATests
     Public Sub ProjectsAPersonWhoseStatusIsNotTerminated()
         Dim objectType As String = Nothing
         Assert.True(rules.ShouldProjectToMV(Person("on leave"), objectType))
+        Assert.True(rules.ShouldProjectToMV(New CSEntry(), objectType))
         Assert.Equal("person", objectType)
     End Sub
 

@@ -102,9 +102,9 @@ namespace GroupPopulator
 				{
 					myReader.GetValues(itemArray);
 					
-					if (!itemArray[0].Equals("") && 
-						!itemArray[1].Equals("") && 
-						!itemArray[2].Equals(""))
+					if (!itemArray[0].ToString().Equals("") && 
+						!itemArray[1].ToString().Equals("") && 
+						!itemArray[2].ToString().Equals(""))
 					{
 						guid   =  itemArray[0].ToString().Trim();
 						dn     =  itemArray[1].ToString().Trim();
@@ -182,7 +182,7 @@ namespace GroupPopulator
 				{
 					myReader.GetValues(itemArray);
 
-					if (!itemArray[0].Equals("") && !itemArray[1].Equals(""))
+					if (!itemArray[0].ToString().Equals("") && !itemArray[1].ToString().Equals(""))
 					{
 						guid =  itemArray[0].ToString().ToUpper().Trim();
 						dn =  itemArray[1].ToString().Trim();

@@ -42,8 +42,8 @@ public class GroupPopulatorTests
 	public void WritesEachPersonOnceAndEachGroupWithItsMembersSkippingAnEmptyDefinition()
 	{
 		MakeCatalogs(
-			"('a1b2c3d4-0000-0000-0000-000000000001', 'person', 'Ann Smith'), ('a1b2c3d4-0000-0000-0000-000000000002', 'person', 'Bob Jones')",
-			"('{G1}', 'Everyone', 'object_type = ''person'''), ('{G2}', 'Unnamed', ''), ('{G3}', 'Smiths', 'displayname like ''%Smith''')");
+			"('a1b2c3d4-0000-0000-0000-000000000001', 'person', 'Ann Smith'), ('a1b2c3d4-0000-0000-0000-000000000002', 'person', 'Bob Jones'), ('a3', 'person', NULL)",
+			"('{G1}', 'Everyone', 'object_type = ''person'''), ('{G2}', 'Unnamed', ''), ('{G4}', 'No clause', NULL), ('{G3}', 'Smiths', 'displayname like ''%Smith''')");
 
 		var (exitCode, _) = Start();
 

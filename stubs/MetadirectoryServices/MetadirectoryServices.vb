@@ -14,7 +14,7 @@ Namespace Microsoft.MetadirectoryServices
         Function Deprovision(ByVal csentry As CSEntry) As DeprovisionAction
     End Interface
 
-    ' An entry's attributes by name; an attribute that was never set has the Value Nothing.
+    ' An entry's attributes by name; an attribute that was never set has the Value Nothing and is not present.
     Public MustInherit Class Entry
         Private ReadOnly attributes As New Dictionary(Of String, Attrib)
 
@@ -40,6 +40,12 @@ Namespace Microsoft.MetadirectoryServices
 
     Public Class Attrib
         Public Property Value As String
+
+        Public ReadOnly Property IsPresent As Boolean
+            Get
+                Return Value IsNot Nothing
+            End Get
+        End Property
     End Class
 
     Public Class ValueCollection
